@@ -27,6 +27,7 @@ Public Class Module1Tests
         Form2.ListBox5.Items.Clear()
         Try
             Assert.Equal(1L, GetAllFiles(root, ".docx"))
+            Assert.Equal(0L, GetAllFiles(IO.Path.Combine(root, "none"), ".docx"))
             Assert.Equal({IO.Path.Combine(root, "a.docx"), IO.Path.Combine(root, "sub", "b.docx")}, Form2.ListBox5.Items.Cast(Of String)().OrderBy(Function(s) s))
         Finally
             IO.Directory.Delete(root, True)
