@@ -17,6 +17,7 @@ Module Module1
             MsgBox("文件名及路径不能为空！")
             End
         End If
+        If InStr(xcStr1, "\") = 0 Then Return ""
         Dim xcStr2 As String
         Do
             xcStr2 = Microsoft.VisualBasic.Right(xcStr1, 1)
@@ -92,6 +93,7 @@ Module Module1
             Next
             Return 1
         Catch ex As IO.DirectoryNotFoundException
+        Catch ex As UnauthorizedAccessException
         End Try
     End Function
 

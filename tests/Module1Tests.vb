@@ -24,12 +24,15 @@ Public Class Module1Tests
         For Each name As String In {"a.docx", "~$a.docx", "c.txt", "sub/b.docx"}
             IO.File.WriteAllText(IO.Path.Combine(root, name), "")
         Next
+        Dim locked As String = IO.Directory.CreateDirectory(IO.Path.Combine(root, "locked")).FullName
+        Process.Start("chmod", "000 " & locked).WaitForExit() ' a folder the user may not open is skipped
         Form2.ListBox5.Items.Clear()
         Try
             Assert.Equal(1L, GetAllFiles(root, ".docx"))
             Assert.Equal(0L, GetAllFiles(IO.Path.Combine(root, "none"), ".docx"))
             Assert.Equal({IO.Path.Combine(root, "a.docx"), IO.Path.Combine(root, "sub", "b.docx")}, Form2.ListBox5.Items.Cast(Of String)().OrderBy(Function(s) s))
         Finally
+            Process.Start("chmod", "700 " & locked).WaitForExit()
             IO.Directory.Delete(root, True)
         End Try
     End Sub
