@@ -12,49 +12,47 @@ Module Module1
     Private Declare Function WritePrivateProfileString& Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName$, ByVal lpKeyName$, ByVal lpString$, ByVal lpFileName$)
 #End Region
 
-    Function PathGet(ByVal xcStr1 As String)
-        If xcStr1 = "" Then
+    Function PathGet(ByVal fileName As String)
+        If fileName = "" Then
             MsgBox("文件名及路径不能为空！")
             End
         End If
-        If InStr(xcStr1, "\") = 0 Then Return ""
-        Dim xcStr2 As String
+        If InStr(fileName, "\") = 0 Then Return ""
+        Dim lastChar As String
         Do
-            xcStr2 = Microsoft.VisualBasic.Right(xcStr1, 1)
-            xcStr1 = Left(xcStr1, Len(xcStr1) - 1)
-        Loop Until xcStr2 = "\"
-        xcStr1 = xcStr1 & "\"
-        PathGet = xcStr1
+            lastChar = Microsoft.VisualBasic.Right(fileName, 1)
+            fileName = Left(fileName, Len(fileName) - 1)
+        Loop Until lastChar = "\"
+        fileName = fileName & "\"
+        PathGet = fileName
     End Function
-    Function StrTrim(ByVal xcStr2 As String)
-        If xcStr2 = "" Then
+    Function StrTrim(ByVal fileName As String)
+        If fileName = "" Then
             MsgBox("文件名及路径不能为空！")
             End
         End If
-        Dim xcINT&
-        xcINT = 1
-        Do While xcINT <> 0
-            xcStr2 = Mid(xcStr2, xcINT)
-            xcINT = InStr(xcStr2, "\") + 1
-            If xcINT = 1 Then xcINT = xcINT - 1
+        Dim nextStart&
+        nextStart = 1
+        Do While nextStart <> 0
+            fileName = Mid(fileName, nextStart)
+            nextStart = InStr(fileName, "\") + 1
+            If nextStart = 1 Then nextStart = nextStart - 1
         Loop
-        Dim XcG&
-        XcG& = Len(xcStr2) - 7
-        StrTrim = Mid(xcStr2, 1, XcG&)
+        StrTrim = Mid(fileName, 1, Len(fileName) - 7)
     End Function
-    Function StrTrimX(ByVal xcStr2 As String)
-        If xcStr2 = "" Then
+    Function StrTrimX(ByVal fileName As String)
+        If fileName = "" Then
             MsgBox("文件名及路径不能为空！")
             End
         End If
-        Dim xcINT&
-        xcINT = 1
-        Do While xcINT <> 0
-            xcStr2 = Mid(xcStr2, xcINT)
-            xcINT = InStr(xcStr2, "\") + 1
-            If xcINT = 1 Then xcINT = xcINT - 1
+        Dim nextStart&
+        nextStart = 1
+        Do While nextStart <> 0
+            fileName = Mid(fileName, nextStart)
+            nextStart = InStr(fileName, "\") + 1
+            If nextStart = 1 Then nextStart = nextStart - 1
         Loop
-        StrTrimX = xcStr2
+        StrTrimX = fileName
     End Function
     '读取ini上次路径文件
     Public Function WriteOneString(ByVal section As String, ByVal key As String, ByVal value As String, ByVal filename As String) As Long
