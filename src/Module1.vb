@@ -8,7 +8,6 @@ Module Module1
     '   '得到windows目录',
     Private Declare Function GetWindowsDirectory& Lib "kernel32" Alias "GetWindowsDirectoryA" (ByVal lpBuffer$, ByVal nSize&)
     '   '读写ini文件' 注：读写ini文件时只能使用绝对路径',
-    Private Declare Function GetPrivateProfileString& Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName$, ByVal lpKeyName$, ByVal lpDefault$, ByVal lpReturnedString$, ByVal nSize&, ByVal lpFileName$)
     Private Declare Function WritePrivateProfileString& Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName$, ByVal lpKeyName$, ByVal lpString$, ByVal lpFileName$)
 #End Region
 
@@ -57,18 +56,17 @@ Module Module1
     '读取ini上次路径文件
     Public Function WriteOneString(ByVal section As String, ByVal key As String, ByVal value As String, ByVal filename As String) As Long
         Dim strBuf As String
-        strBuf = New String(" ", 1000)
         strBuf = value & vbNullChar
         WriteOneString = CBool(WritePrivateProfileString(section, key, strBuf, filename))
     End Function
 
     Public Function ReadOneString(ByVal section As String, ByVal key As String, ByVal Filename As String) As String
         Dim strBuf As String
-        Dim lngDim As Integer
+        Dim nullAt As Integer
         strBuf = New String(" ", 1000)
         GetPrivateProfileString(section, key, "", strBuf, 1000, Filename)
-        lngDim = InStr(strBuf, vbNullChar)
-        ReadOneString = Trim(Left(strBuf, lngDim - 1))
+        nullAt = InStr(strBuf, vbNullChar)
+        ReadOneString = Trim(Left(strBuf, nullAt - 1))
     End Function
 
     '得到文件夹及其子文件夹中指定格式的所有文件
