@@ -70,22 +70,22 @@ Module Module1
     End Function
 
     '得到文件夹及其子文件夹中指定格式的所有文件
-    Public Function GetAllFiles(ByVal FilePath As String, ByVal Format1 As String) As Long
-        If FilePath Is Nothing Then Exit Function
-        Dim di As New IO.DirectoryInfo(FilePath)
+    Public Function GetAllFiles(ByVal folderPath As String, ByVal extension As String) As Long
+        If folderPath Is Nothing Then Exit Function
+        Dim di As New IO.DirectoryInfo(folderPath)
         Try
-            Dim aryFi As IO.FileInfo() = di.GetFiles("*" & Format1)
+            Dim aryFi As IO.FileInfo() = di.GetFiles("*" & extension)
             Dim fi As IO.FileInfo
             For Each fi In aryFi
                 If InStr(Mid(fi.Name, 1, 3), "~$") = 0 Then
-                    If LCase(Microsoft.VisualBasic.Right(fi.Name, Len(Format1))) = Format1 Then
+                    If LCase(Microsoft.VisualBasic.Right(fi.Name, Len(extension))) = extension Then
                         Form2.ListBox5.Items.Add(fi.FullName)
                     End If
                 End If
             Next
             Dim dri As IO.DirectoryInfo
             For Each dri In di.GetDirectories()
-                GetAllFiles(dri.FullName, Format1)
+                GetAllFiles(dri.FullName, extension)
             Next
             Return 1
         Catch ex As IO.DirectoryNotFoundException
