@@ -114,9 +114,7 @@ Module Module1
         value = value.Replace("@", String.Empty)
         value = value.Replace("#", String.Empty)
         value = value.Replace("$", String.Empty)
-        value = value.Replace("%", String.Empty)
         value = value.Replace("^", String.Empty)
-        value = value.Replace("&", String.Empty)
         value = value.Replace("*", String.Empty)
         value = value.Replace("(", String.Empty)
         value = value.Replace(")", String.Empty)
@@ -137,7 +135,6 @@ Module Module1
         value = value.Replace("|", String.Empty)
         value = value.Replace(":", String.Empty)
         value = value.Replace("‘", String.Empty)
-        value = value.Replace("""", String.Empty)
         value = value.Replace("""", String.Empty)
         value = value.Replace(" ", String.Empty)
         Return value
