@@ -295,7 +295,7 @@ Module Module1
     '//这个是小写转大写	'
     Public Function ByteUpper(ByVal byteValue As Byte) As Byte
         Dim c As Char = Convert.ToChar(byteValue)
-        If (CStr(c) < "a" Or CStr(c) > "z") Then
+        If (c < "a" Or c > "z") Then
             Return byteValue
         Else
             Return Convert.ToByte(byteValue - 32)
@@ -381,7 +381,7 @@ Module Module1
             myIV = "YOUR_IV_"
         End If
         Dim mobjDES = New System.Security.Cryptography.DESCryptoServiceProvider()
-        Dim mobjInputByteArray = System.Text.Encoding.[Default].GetBytes(SourceStr)
+        Dim mobjInputByteArray = System.Text.Encoding.Default.GetBytes(SourceStr)
         mobjDES.Key = System.Text.Encoding.UTF8.GetBytes(myKey)
         mobjDES.IV = System.Text.Encoding.UTF8.GetBytes(myIV)    '通过key和IV加密'
         Dim mobjStream As New System.IO.MemoryStream()
@@ -397,9 +397,6 @@ Module Module1
     ' DES 解密
     Public Function DecryptDes(SourceStr As String, Optional myKey As String = "", Optional myIV As String = "") As String
         If String.IsNullOrEmpty(SourceStr) Then
-            Return SourceStr
-        End If
-        If SourceStr = "" Then
             Return SourceStr
         End If
         If String.IsNullOrEmpty(myKey) Then
